@@ -15,6 +15,7 @@ Public Class FormTests
 
     Sub New()
         LanveVik.My.MySettings.Default.V6Servername = ""
+        LanveVik.My.MySettings.Default.Save()
     End Sub
 
     ' Acts on the server dialog that the caller's code opens modally.
