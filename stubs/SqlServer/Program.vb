@@ -26,6 +26,7 @@ Module Program
 
     Sub Main(args As String())
         db.Open()
+        ' The program converts only to datetime: a date that converts becomes ISO text, else NULL.
         db.CreateFunction("TRY_CONVERT", Function(type As String, value As Object) As Object
                                              Dim d As DateTime
                                              If DateTime.TryParse(Convert.ToString(value), CultureInfo.InvariantCulture, DateTimeStyles.None, d) Then Return d.ToString("yyyy-MM-dd HH:mm:ss")
