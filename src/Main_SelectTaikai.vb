@@ -14,6 +14,7 @@ Public Class Main_SelectTaikai
         If Not CheckServerConnection(My.Settings.V6Servername) Then
             Dim frm As New Main_ServerSelect
             frm.ShowDialog()
+            frm.Dispose()
         End If
 
         RefleshTaikai()
@@ -84,6 +85,7 @@ Public Class Main_SelectTaikai
         frm.ShowDialog()
         Me.Visible = True
         Dim result As DialogResult = frm.DialogResult
+        frm.Dispose()
         If result = DialogResult.OK Then
             RefleshTaikai()
         End If
@@ -91,7 +93,8 @@ Public Class Main_SelectTaikai
 
     '選択終了
     Private Sub DgvTaikai_MouseDoubleClick(sender As Object, e As MouseEventArgs) Handles dgvTaikai.MouseDoubleClick
-        AfterTaikaiSelect()
+        ' Only a double-click on a row chooses; the header and the empty area below do not.
+        If dgvTaikai.HitTest(e.X, e.Y).RowIndex >= 0 Then AfterTaikaiSelect()
     End Sub
 
     '選択された大会を記録してフォームを閉じる。

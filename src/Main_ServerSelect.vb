@@ -18,7 +18,7 @@ Public Class Main_ServerSelect
             ConnectServerName = CmbServer.SelectedItem
         End If
         '末尾にインスタンス名が入っていなければ追加
-        If Not ConnectServerName.ToLower.Contains("\sqlexpress") Then
+        If Not ConnectServerName.Contains("\") Then
             ConnectServerName += "\SQLEXPRESS"
         End If
 
@@ -54,9 +54,10 @@ Public Class Main_ServerSelect
 
 
     ''' <summary>
-    ''' A saved name is tested at once, letting the user confirm it directly.
+    ''' A saved name is tested at once, letting the user confirm it directly. This runs on Shown, as
+    ''' during Load the controls report themselves invisible.
     ''' </summary>
-    Private Sub ServerSelect_Load(sender As Object, e As EventArgs) Handles MyBase.Load
+    Private Sub ServerSelect_Load(sender As Object, e As EventArgs) Handles MyBase.Shown
         If My.Settings.V6Servername.ToString.Length > 0 Then
             TbxServerName.Text = My.Settings.V6Servername
             Button1_Click(sender, e)
@@ -73,6 +74,7 @@ Public Class Main_ServerSelect
         '------------------------
         '現在ネットワークにあるSQL Serverを取得する
         Dim table As DataTable = Microsoft.Data.Sql.SqlDataSourceEnumerator.Instance.GetDataSources()
+        CmbServer.Items.Clear()
         For Each row As DataRow In table.Rows
             ' Rows without an instance name are skipped.
             If row("ServerName") IsNot DBNull.Value AndAlso

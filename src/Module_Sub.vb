@@ -44,8 +44,8 @@ Module Module_Sub
     End Sub
 
 	Public Sub SetConnectionString(ServerName As String)
-        cn.ConnectionString = $"Server={ServerName};User ID=Sw;" &
-            "Password=;Database=Sw;TrustServerCertificate=True"
+        cn.ConnectionString = $"Server={ServerName};User ID={My.Settings.SqlUserID};" &
+            $"Password={My.Settings.SqlPassword};Database=Sw;TrustServerCertificate=True"
     End Sub
 
     Public Function CheckServerConnection(ServerName As String) As Boolean

@@ -34,6 +34,24 @@ Namespace My
                 Me("V6Servername") = value
             End Set
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("Sw")>  _
+        Public ReadOnly Property SqlUserID() As String
+            Get
+                Return CType(Me("SqlUserID"),String)
+            End Get
+        End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(),  _
+         Global.System.Diagnostics.DebuggerNonUserCodeAttribute(),  _
+         Global.System.Configuration.DefaultSettingValueAttribute("")>  _
+        Public ReadOnly Property SqlPassword() As String
+            Get
+                Return CType(Me("SqlPassword"),String)
+            End Get
+        End Property
     End Class
 End Namespace
 
