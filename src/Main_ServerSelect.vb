@@ -57,7 +57,7 @@ Public Class Main_ServerSelect
     ''' A saved name is tested at once, letting the user confirm it directly. This runs on Shown, as
     ''' during Load the controls report themselves invisible.
     ''' </summary>
-    Private Sub ServerSelect_Load(sender As Object, e As EventArgs) Handles MyBase.Shown
+    Private Sub ServerSelect_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
         If My.Settings.V6Servername.ToString.Length > 0 Then
             TbxServerName.Text = My.Settings.V6Servername
             Button1_Click(sender, e)
