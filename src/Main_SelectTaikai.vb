@@ -102,7 +102,7 @@ Public Class Main_SelectTaikai
         Try
             ' With no rows CurrentRow is Nothing; the exception is caught and the form stays open.
             If IsNumeric(dgvTaikai.CurrentRow.Cells(0).Value) Then
-                TaikaiNo = CInt((dgvTaikai.CurrentRow.Cells(0).Value))
+                TaikaiNo = CInt(dgvTaikai.CurrentRow.Cells(0).Value)
                 DialogResult = DialogResult.OK
                 Me.Close()
             End If

@@ -58,7 +58,7 @@ Public Class Main_ServerSelect
     ''' during Load the controls report themselves invisible.
     ''' </summary>
     Private Sub ServerSelect_Shown(sender As Object, e As EventArgs) Handles MyBase.Shown
-        If My.Settings.V6Servername.ToString.Length > 0 Then
+        If My.Settings.V6Servername.Length > 0 Then
             TbxServerName.Text = My.Settings.V6Servername
             Button1_Click(sender, e)
         End If
