@@ -10,7 +10,7 @@ Public Class Main_SelectTaikai
     Public Property TaikaiNo As Integer = 0
 
     Private Sub Main_SelectTaikai_Load(sender As Object, e As EventArgs) Handles MyBase.Load
-        ' サーバー接続確認（CheckServerConnection に一本化）
+        ' サーバー接続確認
         If Not CheckServerConnection(My.Settings.V6Servername) Then
             Dim frm As New Main_ServerSelect
             frm.ShowDialog()

@@ -8,8 +8,9 @@ Imports Xunit
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
 
-' J1 to J9 through the forms as the program joins them, under Xvfb, against the SQL Server stand-in
-' loaded with src/Sw.sql and stubs/SqlServer/meets.sql (tests/run starts it).
+' The server dialog's and the meet list's work, through the forms as the program joins them, under
+' Xvfb, against the SQL Server stand-in loaded with src/Sw.sql and stubs/SqlServer/meets.sql
+' (tests/run starts it).
 Public Class FormTests
     Const Server = "localhost\SQLEXPRESS"
 
