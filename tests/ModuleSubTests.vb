@@ -1,6 +1,6 @@
 Imports Xunit
 
-' J10: the helpers of Module_Sub that the rest of the program uses.
+' The helpers of Module_Sub that the rest of the program uses.
 Public Class ModuleSubTests
     <Fact>
     Sub CodeLabels_GiveTheirLabels_AndMarksOutOfRange()
